@@ -289,7 +289,7 @@ ErrorHandler:
     End Sub
 
     ' Add key for list mapping to the configured lists
-    Private Sub AddMonitoredListMappingToConfiguredListsKey(ByVal objMonitoredFolderSetting As cFolderSetting)
+    Friend Shared Sub AddMonitoredListMappingToConfiguredListsKey(ByVal objMonitoredFolderSetting As cFolderSetting)
 
         ' This is read before On Error is set, so a failure on this line is not handled by
         ' ErrorHandler below.

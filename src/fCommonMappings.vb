@@ -456,40 +456,7 @@ LocalErr:
 
         Else
 
-            With FolderSetting
-
-                'Clear the file path because it will take current active items' path.
-                'Hence this fCommonMappings must ALWAYS load the Outlook's folder path, else the
-                'Save will be saved to a different path.
-
-                .strFolderPath = ""
-                .ListSiteURL = tCaseListSiteURL
-                .ListName = tCaseListName
-                .ListGUID = tCaseListGUID
-                .Mappings = objMappings
-
-                ' Key format is site URL & "/" & list name, for example "SiteUrl" and "Tasks" give
-                ' "SiteUrl/Tasks". LoadCommonMappingDialog and SelectSiteList read settings with
-                ' the same format, so both sides must change together.
-                SelectedRegistryKey = .ListSiteURL & "/" & .ListName
-
-                'If the SP list is not registered, add in to the list
-                If CommonConfiguredLists.DicList.ContainsKey(SelectedRegistryKey) = False Then
-
-                    Dim objNewConfiguredList As New cConfiguredList
-                    objNewConfiguredList.RegisteryKey = SelectedRegistryKey
-                    objNewConfiguredList.Site = .ListSiteURL
-                    objNewConfiguredList.List = .ListName
-
-                    CommonConfiguredLists.DicList.Add(objNewConfiguredList.RegisteryKey, objNewConfiguredList)
-
-                End If
-
-                ' The settings and the configured list are written to the registry before the
-                ' choice values are pushed to SharePoint, so a SharePoint failure afterwards does
-                ' not undo the saved mapping.
-                .SaveFieldsSettings(SelectedRegistryKey)
-                SaveConfiguredListsToRegistry(SelectedRegistryKey, DefaultFolderMode, CommonConfiguredLists)
+            Call SaveMappingSetting()
 
                 'Add choiceItem to list
                 Call AddUpdateChoiceItems()
@@ -506,14 +473,57 @@ LocalErr:
                 Err.Clear()
 
 
-            End With
-
         End If
 
         Exit Sub
 
 LocalErr:
         Call subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmMapping.cmdSave.Click")
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes the setting that Save keeps. No handler of its own: an error goes to cmdSave_Click's
+    ''' handler, so the form stays open as before. fMappings overrides it for a folder's own setting.
+    ''' </summary>
+    Protected Overridable Sub SaveMappingSetting()
+
+        With FolderSetting
+
+            'Clear the file path because it will take current active items' path.
+            'Hence this fCommonMappings must ALWAYS load the Outlook's folder path, else the
+            'Save will be saved to a different path.
+
+            .strFolderPath = ""
+            .ListSiteURL = tCaseListSiteURL
+            .ListName = tCaseListName
+            .ListGUID = tCaseListGUID
+            .Mappings = objMappings
+
+            ' Key format is site URL & "/" & list name, for example "SiteUrl" and "Tasks" give
+            ' "SiteUrl/Tasks". LoadCommonMappingDialog and SelectSiteList read settings with
+            ' the same format, so both sides must change together.
+            SelectedRegistryKey = .ListSiteURL & "/" & .ListName
+
+            'If the SP list is not registered, add in to the list
+            If CommonConfiguredLists.DicList.ContainsKey(SelectedRegistryKey) = False Then
+
+                Dim objNewConfiguredList As New cConfiguredList
+                objNewConfiguredList.RegisteryKey = SelectedRegistryKey
+                objNewConfiguredList.Site = .ListSiteURL
+                objNewConfiguredList.List = .ListName
+
+                CommonConfiguredLists.DicList.Add(objNewConfiguredList.RegisteryKey, objNewConfiguredList)
+
+            End If
+
+            ' The settings and the configured list are written to the registry before the
+            ' choice values are pushed to SharePoint, so a SharePoint failure afterwards does
+            ' not undo the saved mapping.
+            .SaveFieldsSettings(SelectedRegistryKey)
+            SaveConfiguredListsToRegistry(SelectedRegistryKey, DefaultFolderMode, CommonConfiguredLists)
+
+        End With
 
     End Sub
 
@@ -1099,7 +1109,7 @@ LocalErr:
 
     End Sub
 
-    Private Function GetDefaultOutlookFolder() As Outlook.MAPIFolder
+    Protected Overridable Function GetDefaultOutlookFolder() As Outlook.MAPIFolder
 
         ' Any other mode returns Nothing, and LoadForm then skips loading the fields and the list.
         Select Case DefaultFolderMode
@@ -1117,7 +1127,7 @@ LocalErr:
 
     End Function
 
-    Private Function GetFolderTypeName() As String
+    Protected Overridable Function GetFolderTypeName() As String
 
         Select Case DefaultFolderMode
             Case enDefaultFolderMode.MailFolder

@@ -203,7 +203,6 @@ Public Module mMain
 106:                objGlobalSettings.ReadGeneralSettings()
 107:                objGlobalSettings.FolderSetting.ReadFieldsSettings(SelectedRegistryKey)
 108:
-109:                fProgressDialog.Show()
 110:
 111:                objSharePoint = New cSharePointConnection
 112:                If objGlobalSettings.HideProgressBar = 0 Then

@@ -25,8 +25,8 @@ Partial Class fChooseLists
         Me.cmdOK = New System.Windows.Forms.Button()
         Me.cmdCancel = New System.Windows.Forms.Button()
         Me.lvLists = New System.Windows.Forms.ListView()
-        Me.List = New System.Windows.Forms.ColumnHeader()
-        Me.Site = New System.Windows.Forms.ColumnHeader()
+        Me.colList = New System.Windows.Forms.ColumnHeader()
+        Me.colSite = New System.Windows.Forms.ColumnHeader()
         Me.optExisting = New System.Windows.Forms.RadioButton()
         Me.optNew = New System.Windows.Forms.RadioButton()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -54,7 +54,7 @@ Partial Class fChooseLists
         '
         'lvLists
         '
-        Me.lvLists.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.List, Me.Site})
+        Me.lvLists.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colList, Me.colSite})
         Me.lvLists.FullRowSelect = True
         Me.lvLists.HideSelection = False
         Me.lvLists.Location = New System.Drawing.Point(31, 108)
@@ -65,15 +65,15 @@ Partial Class fChooseLists
         Me.lvLists.UseCompatibleStateImageBehavior = False
         Me.lvLists.View = System.Windows.Forms.View.Details
         '
-        'List
+        'colList
         '
-        Me.List.Text = "List Name"
-        Me.List.Width = 172
+        Me.colList.Text = "List Name"
+        Me.colList.Width = 172
         '
-        'Site
+        'colSite
         '
-        Me.Site.Text = "SharePoint Site"
-        Me.Site.Width = 342
+        Me.colSite.Text = "SharePoint Site"
+        Me.colSite.Width = 342
         '
         'optExisting
         '
@@ -150,8 +150,8 @@ Partial Class fChooseLists
     Friend WithEvents cmdOK As System.Windows.Forms.Button
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
     Friend WithEvents lvLists As System.Windows.Forms.ListView
-    Friend WithEvents List As System.Windows.Forms.ColumnHeader
-    Friend WithEvents Site As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colList As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colSite As System.Windows.Forms.ColumnHeader
     Friend WithEvents optExisting As System.Windows.Forms.RadioButton
     Friend WithEvents optNew As System.Windows.Forms.RadioButton
     Friend WithEvents Label1 As System.Windows.Forms.Label

@@ -36,11 +36,15 @@ Public Class clsWindowMessaging
     ''' Every message, including VB6_TO_VBNET, still reaches the base handler.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
+        ' Without user32 (Mono off Windows) no message id can be registered, so none is recognised.
+        Try
         Select Case m.Msg
             Case VB6_TO_VBNET_MessageId.ToInt32
 
 
         End Select
+        Catch ex As EntryPointNotFoundException
+        End Try
 
         MyBase.WndProc(m)
     End Sub

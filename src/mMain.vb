@@ -812,6 +812,8 @@ Err_GetCaseOutlookEmbedURL:
 80:                 objOutlookItem.HTMLBody = strMD
                 Case Else
 91:                 strMD = GetSafeBodyFromOutlookItem(objOutlookItem, True)
+                    ' The label GetCaseOutlookEmbedURL puts before the link goes with it.
+                    strMD = VB.Replace(strMD, "SharePoint URL:" & strCasURL, strCasURL)
 
 92:                 strMD = VB.Replace(strMD, strCasURL & vbCrLf & vbCrLf, "")
 93:                 strMD = VB.Replace(strMD, strCasURL & vbCrLf, "")

@@ -66,6 +66,12 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
+        ' Like Outlook, an item without an HTML body gives its plain body as HTML.
+        Protected Function HtmlOrBody(ByVal strHTML As String) As String
+            If strHTML <> "" Or Body = "" Then Return strHTML
+            Return "<html><body>" & System.Net.WebUtility.HtmlEncode(Body).Replace(vbCrLf, "<br>") & "</body></html>"
+        End Function
+
         Friend Function PropertyTable() As String()
             Return strProps.Split(" "c)
         End Function
@@ -142,7 +148,15 @@ Namespace Microsoft.Office.Interop.Outlook
             MyBase.New("IPM.Note", OlDefaultFolders.olFolderDrafts, "HTMLBody:1 To:1 CC:1 BCC:1 SenderName:1 SenderEmailAddress:1 ReceivedTime:5 SentOn:5 FlagStatus:3 FlagRequest:1 UnRead:6")
         End Sub
 
-        Public Property HTMLBody As String = ""
+        Private strHTMLBody As String = ""
+        Public Property HTMLBody As String
+            Get
+                Return HtmlOrBody(strHTMLBody)
+            End Get
+            Set(ByVal value As String)
+                strHTMLBody = value
+            End Set
+        End Property
         Public Property [To] As String = ""
         Public Property CC As String = ""
         Public Property BCC As String = ""
@@ -166,7 +180,15 @@ Namespace Microsoft.Office.Interop.Outlook
             MyBase.New("IPM.Post", OlDefaultFolders.olFolderDrafts, "HTMLBody:1 SenderName:1 ReceivedTime:5 FlagStatus:3 FlagRequest:1")
         End Sub
 
-        Public Property HTMLBody As String = ""
+        Private strHTMLBody As String = ""
+        Public Property HTMLBody As String
+            Get
+                Return HtmlOrBody(strHTMLBody)
+            End Get
+            Set(ByVal value As String)
+                strHTMLBody = value
+            End Set
+        End Property
         Public Property SenderName As String = ""
         Public Property ReceivedTime As Date
         Public Property FlagStatus As OlFlagStatus

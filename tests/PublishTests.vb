@@ -34,8 +34,7 @@ Public Class PublishTests
     Private Sub Run(ByVal sp As SharePointServer, ByVal intAction As Integer, ByVal strFolder As String, ByVal strEntryIDs As String, ByVal strList As String, Optional ByVal strSPID As String = "")
         Dim strCommand As String = "0|" & intAction & "|" & strFolder.Replace(" ", "*") & "|" & StoreID & "|" & Inbox & "|" & strEntryIDs & "|" & sp.SiteURL & "/" & strList
         If strSPID <> "" Then strCommand = strCommand & "|" & strSPID
-        ' Mono splits the argument string as a shell does: "\\" inside quotes gives one "\".
-        Assert.Equal(0, RunProgram(strCommand.Replace("\", "\\")))
+        Assert.Equal(0, RunProgram(strCommand))
     End Sub
 
     Private Function Item(ByVal sp As SharePointServer, ByVal strList As String, ByVal strID As String) As XmlElement

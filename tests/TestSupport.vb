@@ -49,7 +49,8 @@ Public Module TestSupport
     ''' that has not ended after two minutes is killed and fails the test.
     ''' </summary>
     Public Function RunProgram(ByVal strCommand As String) As Integer
-        Dim psi As New ProcessStartInfo("mono", """" & ExePath & """ """ & strCommand & """")
+        ' Mono splits the argument string as a shell does, so each backslash is doubled to arrive as one.
+        Dim psi As New ProcessStartInfo("mono", """" & ExePath & """ """ & strCommand.Replace("\", "\\") & """")
         psi.UseShellExecute = False
         Using p As Process = Process.Start(psi)
             If Not p.WaitForExit(120000) Then

@@ -245,9 +245,9 @@ L0:
                                         ' No second argument is passed, so strListName is not
                                         ' touched here.
                                         strCheckWebURL = GetSiteURLAndListName(aListField.sURL)
-                                        ' Auto-select needs the list's site URL to equal the typed
+                                        ' Auto-select needs the list's site URL to equal the site part of the typed
                                         ' URL and the name to match, both case-insensitively.
-                                        If LCase(Trim(txtSiteURL.Text)) = LCase(fncClearEndSlash(strCheckWebURL)) Then
+                                        If LCase(fncClearEndSlash(objSharePoint.ServerPath)) = LCase(fncClearEndSlash(strCheckWebURL)) Then
                                             'if list name matches, then select this list
                                             If LCase(aListField.sName) = LCase(strListName) Then
                                                 tvSites.SelectedNode = aListNode
@@ -283,7 +283,7 @@ L0:
         If Not allTopLevelWebs Is Nothing Then allTopLevelWebs.Clear()
         allTopLevelWebs = Nothing
 
-        lblWarning.Visible = False
+        If lblWarning.Text = "" Then lblWarning.Visible = False
 
         If Not allFirstLevelLists Is Nothing Then allFirstLevelLists.Clear()
         allFirstLevelLists = Nothing

@@ -3,9 +3,10 @@
 ''' </summary>
 Public Class cUISettings
 
-    ' fChooseSharePointList's designer size.
-    Private Const intSPListDialogDefaultWidth As Integer = 514
-    Private Const intSPListDialogDefaultHeight As Integer = 466
+    ' fChooseSharePointList's outer size (its designer client area 514 x 466 plus the frame; also
+    ' the smallest size its ResizeEnd allows).
+    Private Const intSPListDialogDefaultWidth As Integer = 530
+    Private Const intSPListDialogDefaultHeight As Integer = 500
 
     Public SPListDialog_Width As Integer = intSPListDialogDefaultWidth
     Public SPListDialog_Height As Integer = intSPListDialogDefaultHeight

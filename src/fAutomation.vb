@@ -417,6 +417,9 @@ ErrorHandler:
 
         End If
 
+        ' A dialog ended by Hide (the list chooser, the mapping's Cancel) leaves the forms it disabled
+        ' disabled under Mono, so this form is enabled again before it is shown.
+        Me.Enabled = True
 220:    Me.Visible = True
 
 230:    On Error Resume Next

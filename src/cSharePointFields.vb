@@ -32,7 +32,9 @@ L0:
             Case "Note"
                 FieldTakes = (strDataType = "Text" Or strDataType = "Note")
             Case "Text"
-                FieldTakes = (strDataType = "Text" Or strDataType = "Choice" Or strDataType = "Number")
+                ' Not "Choice": Save pushes a Choice row's values into its field as CHOICES, which
+                ' would turn a text field into a choice field.
+                FieldTakes = (strDataType = "Text" Or strDataType = "Number")
             Case "DateTime"
                 FieldTakes = (strDataType = "DateTime")
             Case "Number"

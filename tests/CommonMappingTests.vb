@@ -9,10 +9,7 @@ Public Class CommonMappingTests
     Private Sub RunCommonMapping(ByVal sp As SharePointServer, ByVal onList As Action(Of fChooseCommonLists), ByVal onGrid As Action(Of fCommonMappings))
         fProgressDialog = New frmProgressDialog
         fCommonList = New fChooseCommonLists
-        onList = Guard(onList)
-        onGrid = Guard(onGrid)
         WhenShown(Of fChooseCommonLists)(onList, Sub() fCommonList.ShowDialog())
-        If exGuarded IsNot Nothing Then Throw exGuarded
         If SelectedRegistryKey = "" Then Exit Sub
         fChooseList = New fChooseSharePointList
         fProgressDialog.Show()
@@ -34,22 +31,7 @@ Public Class CommonMappingTests
         Else
             WhenShown(Of fCommonMappings)(onGrid, Sub() fCommonMappingDialog.ShowDialog())
         End If
-        If exGuarded IsNot Nothing Then Throw exGuarded
     End Sub
-
-    Private exGuarded As Exception
-
-    ' A failed check inside a shown form closes it: the test ends and fails.
-    Private Function Guard(Of T As Form)(ByVal act As Action(Of T)) As Action(Of T)
-        Return Sub(f)
-                   Try
-                       act(f)
-                   Catch ex As Exception
-                       exGuarded = ex
-                       f.Close()
-                   End Try
-               End Sub
-    End Function
 
     Private Shared Function Grid(ByVal f As fCommonMappings) As DataGridView
         Return CType(f.FPS.Controls(0), DataGridView)
@@ -177,25 +159,6 @@ Public Class CommonMappingTests
             Assert.Equal("", Mapping(sp))
             Assert.Equal("", ReadSettingFromRegistry("", "ConfiguredListsMail", ""))
         End Using
-    End Sub
-
-    ' Hands onShown the form that act opens over those already open (a message box, an input box).
-    Private Shared Sub WhenNewForm(ByVal onShown As Action(Of Form), ByVal act As Action)
-        Dim lstOld As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim fNew As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso Not lstOld.Contains(f))
-                                 If fNew Is Nothing Then Return
-                                 tmr.Stop()
-                                 Try
-                                     onShown(fNew)
-                                 Catch
-                                     fNew.Close()
-                                 End Try
-                             End Sub
-        tmr.Start()
-        act()
-        tmr.Stop()
     End Sub
 
     Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)

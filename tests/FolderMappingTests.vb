@@ -97,7 +97,7 @@ Public Class AutomationTests
         Using sp As New SharePointServer(NewEnvironment())
             WhenShown(Of fAutomation)(
                 Sub(f)
-                    WhenTitled("Select Folder", Sub(p) PickInList(p, Inbox), Sub() f.cmdPickFolder.PerformClick())
+                    WhenNewForm(Sub(p) PickInList(p, Inbox), Sub() f.cmdPickFolder.PerformClick(), "Select Folder")
                     Assert.Equal(Inbox, f.txtSelectedFolder.Text)
                     WhenShown(Of fMappings)(Sub(m) FolderMappingTests.MapAndSave(m, "Subject", "Subject"),
                         Sub() WhenShown(Of fChooseSharePointList)(Sub(c) FolderMappingTests.ChooseList(c, sp.SiteURL, "Mail"), Sub() f.cmdFields.PerformClick()))
@@ -126,8 +126,8 @@ Public Class AutomationTests
                 Sub(f)
                     Assert.Equal(Inbox, f.lvFolders.Items(0).Text)
                     ' The message box (its text is drawn, not a control) is the only answer to a second pick.
-                    WhenTitled("Select Folder", Sub(p) PickInList(p, Inbox),
-                        Sub() WhenTitled("Publisher Process", Sub(b) b.DialogResult = DialogResult.OK, Sub() f.cmdPickFolder.PerformClick()))
+                    WhenNewForm(Sub(p) PickInList(p, Inbox),
+                        Sub() WhenNewForm(Sub(b) b.DialogResult = DialogResult.OK, Sub() f.cmdPickFolder.PerformClick(), "Publisher Process"), "Select Folder")
                     Assert.Equal(1, f.lvFolders.Items.Count)
                     Assert.Equal("", f.txtSelectedFolder.Text)
                     f.lvFolders.Items(0).Selected = True
@@ -209,23 +209,5 @@ Public Class AutomationTests
         p.DialogResult = DialogResult.OK
     End Sub
 
-    ' WhenShown for a form known by its title (the stand-in's folder picker, a message box).
-    Private Sub WhenTitled(ByVal strTitle As String, ByVal onShown As Action(Of Form), ByVal act As Action)
-        Dim blnDone As Boolean = False, dtDeadline As Date = Now.AddSeconds(60), tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.Text = strTitle)
-                                 If f Is Nothing And Now < dtDeadline Then Return
-                                 tmr.Stop()
-                                 blnDone = f IsNot Nothing
-                                 If blnDone Then onShown(f)
-                             End Sub
-        tmr.Start()
-        Try
-            act()
-        Finally
-            tmr.Stop()
-        End Try
-        Assert.True(blnDone, strTitle & " was not shown")
-    End Sub
 
 End Class

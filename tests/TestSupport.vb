@@ -116,11 +116,28 @@ Public Module TestSupport
 
     ''' <summary>
     ''' Runs act, which opens a modal form, and hands the first visible form of type T to onShown
-    ''' from inside the form's message loop. After the deadline every open form is closed, so a test
-    ''' never hangs, and the test fails.
+    ''' from inside the form's message loop.
     ''' </summary>
     Public Sub WhenShown(Of T As Form)(ByVal onShown As Action(Of T), ByVal act As Action, Optional ByVal intSeconds As Integer = 60)
+        WhenFormShown(Function(f) TypeOf f Is T, Sub(f) onShown(CType(f, T)), act, GetType(T).Name, intSeconds)
+    End Sub
+
+    ''' <summary>
+    ''' The same for a form that act opens over those already open (a message box, an input box,
+    ''' the folder picker), with that title when one is given.
+    ''' </summary>
+    Public Sub WhenNewForm(ByVal onShown As Action(Of Form), ByVal act As Action, Optional ByVal strTitle As String = Nothing)
+        Dim lstOld As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
+        WhenFormShown(Function(f) Not lstOld.Contains(f) AndAlso (strTitle Is Nothing OrElse f.Text = strTitle), onShown, act, If(strTitle, "a new form"), 60)
+    End Sub
+
+    ''' <summary>
+    ''' A check that fails inside onShown closes the form and fails the test once act returns. After
+    ''' the deadline every open form is closed, so a test never hangs, and the test fails.
+    ''' </summary>
+    Private Sub WhenFormShown(ByVal blnFits As Func(Of Form, Boolean), ByVal onShown As Action(Of Form), ByVal act As Action, ByVal strWhat As String, ByVal intSeconds As Integer)
         Dim blnDone As Boolean = False
+        Dim exInside As Exception = Nothing
         Dim dtDeadline As Date = Now.AddSeconds(intSeconds)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick,
@@ -132,14 +149,16 @@ Public Module TestSupport
                     Next
                     Return
                 End If
-                For Each f As Form In Application.OpenForms
-                    If TypeOf f Is T AndAlso f.Visible Then
-                        tmr.Stop()
-                        blnDone = True
-                        onShown(CType(f, T))
-                        Return
-                    End If
-                Next
+                Dim fShown As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso blnFits(f))
+                If fShown Is Nothing Then Return
+                tmr.Stop()
+                blnDone = True
+                Try
+                    onShown(fShown)
+                Catch ex As Exception
+                    exInside = ex
+                    fShown.Close()
+                End Try
             End Sub
         tmr.Start()
         Try
@@ -147,19 +166,8 @@ Public Module TestSupport
         Finally
             tmr.Stop()
         End Try
-        Assert.True(blnDone, GetType(T).Name & " was not shown")
+        If exInside IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(exInside).Throw()
+        Assert.True(blnDone, strWhat & " was not shown")
     End Sub
-
-    ''' <summary>
-    ''' Answers the message box that act opens with the button and returns the message's text.
-    ''' </summary>
-    Public Function AnswerMessageBox(ByVal act As Action, ByVal dr As DialogResult) As String
-        Dim strText As String = ""
-        WhenShown(Of Form)(Sub(f)
-                               strText = String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text))
-                               f.DialogResult = dr
-                           End Sub, act)
-        Return strText
-    End Function
 
 End Module

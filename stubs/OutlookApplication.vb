@@ -15,7 +15,6 @@ Namespace Microsoft.Office.Interop.Outlook
         End Property
 
         Public Function GetNamespace(ByVal Type As String) As [NameSpace]
-            If UCase(Type) <> "MAPI" Then Throw New ArgumentException("Only the MAPI namespace exists.")
             Return mNameSpace
         End Function
 
@@ -33,7 +32,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Friend ReadOnly mStore As OutlookStore
 
         Friend Sub New()
-            mStore = New OutlookStore(Me)
+            mStore = New OutlookStore()
         End Sub
 
         Public ReadOnly Property CurrentUser As Recipient

@@ -3,14 +3,10 @@
 Namespace Microsoft.Office.Interop.Outlook
 
     Public Enum OlDefaultFolders
-        olFolderDeletedItems = 3
-        olFolderOutbox = 4
-        olFolderSentMail = 5
         olFolderInbox = 6
         olFolderCalendar = 9
         olFolderContacts = 10
         olFolderJournal = 11
-        olFolderNotes = 12
         olFolderTasks = 13
         olFolderDrafts = 16
     End Enum
@@ -21,7 +17,6 @@ Namespace Microsoft.Office.Interop.Outlook
         olContactItem = 2
         olTaskItem = 3
         olJournalItem = 4
-        olNoteItem = 5
         olPostItem = 6
     End Enum
 
@@ -32,7 +27,6 @@ Namespace Microsoft.Office.Interop.Outlook
         olDateTime = 5
         olYesNo = 6
         olDuration = 7
-        olKeywords = 11
         olPercent = 12
         olCurrency = 14
         olInteger = 20
@@ -41,48 +35,33 @@ Namespace Microsoft.Office.Interop.Outlook
     Public Enum OlFlagStatus
         olNoFlag = 0
         olFlagComplete = 1
-        olFlagMarked = 2
     End Enum
 
     Public Enum OlInspectorClose
-        olSave = 0
         olDiscard = 1
-        olPromptForSave = 2
     End Enum
 
     Public Enum OlSaveAsType
-        olTXT = 0
-        olRTF = 1
         olMSG = 3
-        olHTML = 5
     End Enum
 
     Public Enum OlImportance
-        olImportanceLow = 0
         olImportanceNormal = 1
         olImportanceHigh = 2
     End Enum
 
     Public Enum OlSensitivity
         olNormal = 0
-        olPersonal = 1
-        olPrivate = 2
-        olConfidential = 3
     End Enum
 
     Public Enum OlBusyStatus
-        olFree = 0
-        olTentative = 1
         olBusy = 2
         olOutOfOffice = 3
     End Enum
 
     Public Enum OlTaskStatus
-        olTaskNotStarted = 0
         olTaskInProgress = 1
         olTaskComplete = 2
-        olTaskWaiting = 3
-        olTaskDeferred = 4
     End Enum
 
 End Namespace

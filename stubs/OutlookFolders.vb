@@ -3,14 +3,12 @@
 Namespace Microsoft.Office.Interop.Outlook
 
     Public Class MAPIFolder
-        Friend ReadOnly mStore As OutlookStore
         Friend ReadOnly mParent As MAPIFolder
         Friend ReadOnly intDefaultFolder As Integer
         Friend ReadOnly colFolders As New List(Of MAPIFolder)
         Friend ReadOnly colItems As New List(Of OutlookItem)
 
-        Friend Sub New(ByVal objStore As OutlookStore, ByVal objParent As MAPIFolder, ByVal strName As String, ByVal strEntryID As String, ByVal strStoreID As String, ByVal intItemType As OlItemType, ByVal intDefault As Integer)
-            mStore = objStore
+        Friend Sub New(ByVal objParent As MAPIFolder, ByVal strName As String, ByVal strEntryID As String, ByVal strStoreID As String, ByVal intItemType As OlItemType, ByVal intDefault As Integer)
             mParent = objParent
             Name = strName
             EntryID = strEntryID
@@ -29,14 +27,6 @@ Namespace Microsoft.Office.Interop.Outlook
             Get
                 If mParent Is Nothing Then Return "\\" & Name
                 Return mParent.FolderPath & "\" & Name
-            End Get
-        End Property
-
-        ' The parent folder, or the NameSpace for a mailbox.
-        Public ReadOnly Property Parent As Object
-            Get
-                If mParent Is Nothing Then Return mStore.objNameSpace
-                Return mParent
             End Get
         End Property
 
@@ -61,25 +51,6 @@ Namespace Microsoft.Office.Interop.Outlook
             colList = colFolders
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return colList.Count
-            End Get
-        End Property
-
-        ' By name (any case) or by 1-based index; raises when missing, like Outlook.
-        Default Public ReadOnly Property Item(ByVal Index As Object) As MAPIFolder
-            Get
-                If TypeOf Index Is String Then
-                    For Each objFolder As MAPIFolder In colList
-                        If String.Equals(objFolder.Name, Index, StringComparison.OrdinalIgnoreCase) Then Return objFolder
-                    Next
-                    Throw OutlookStore.NotFound()
-                End If
-                Return colList(CInt(Index) - 1)
-            End Get
-        End Property
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return colList.ToArray().GetEnumerator()
         End Function
@@ -99,20 +70,9 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Object
-            Get
-                Return mFolder.colItems(Index - 1)
-            End Get
-        End Property
-
         ' Enumerates a copy, so items may be saved or deleted inside the loop.
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return mFolder.colItems.ToArray().GetEnumerator()
-        End Function
-
-        ' A new unsaved item of the folder's kind (or of ItemType); its Save puts it here.
-        Public Function Add(Optional ByVal ItemType As Object = Nothing) As Object
-            Return mFolder.mStore.NewItem(If(ItemType, mFolder.DefaultItemType), mFolder)
         End Function
     End Class
 

@@ -1,14 +1,12 @@
 ' Stand-in for the Outlook host's object model (reached by CreateObject("Outlook.Application")):
 ' the item kinds (MailItem with _MailItem, PostItem, AppointmentItem, TaskItem, ContactItem,
 ' JournalItem) and what they share.
-Imports System.IO
 Imports System.Reflection
 
 Namespace Microsoft.Office.Interop.Outlook
 
     Public MustInherit Class OutlookItem
         Friend mStore As OutlookStore
-        ' The item's folder; set before the first Save only by Items.Add.
         Friend mFolder As MAPIFolder
         Friend strEntryID As String = ""
         Friend ReadOnly colUserProps As New List(Of UserProperty)
@@ -105,21 +103,11 @@ Namespace Microsoft.Office.Interop.Outlook
             End If
         End Sub
 
-        ' olTXT: subject and body; olHTML: the HTML body; olMSG and olRTF: the item as the store file holds it.
+        ' olMSG: the item as the store file holds it.
         Public Sub SaveAs(ByVal Path As String, Optional ByVal Type As OlSaveAsType = OlSaveAsType.olMSG)
-            Select Case Type
-                Case OlSaveAsType.olTXT
-                    File.WriteAllText(Path, "Subject: " & Subject & vbCrLf & vbCrLf & Body)
-                Case OlSaveAsType.olHTML
-                    Dim p As PropertyInfo = StoredProperty("HTMLBody")
-                    Dim strHtml As String = If(p Is Nothing, "", CStr(p.GetValue(Me, Nothing)))
-                    If strHtml = "" Then strHtml = "<pre>" & System.Net.WebUtility.HtmlEncode(Body) & "</pre>"
-                    File.WriteAllText(Path, strHtml)
-                Case Else
-                    Dim doc As New XmlDocument
-                    doc.AppendChild(OutlookStore.WriteItem(doc, Me))
-                    doc.Save(Path)
-            End Select
+            Dim doc As New XmlDocument
+            doc.AppendChild(OutlookStore.WriteItem(doc, Me))
+            doc.Save(Path)
         End Sub
 
         ' Shows the subject and body in a plain window.
@@ -130,7 +118,6 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
 
         Public Sub Close(ByVal SaveMode As OlInspectorClose)
-            If SaveMode = OlInspectorClose.olSave Then Save()
             If frmInspector IsNot Nothing Then frmInspector.Close()
             frmInspector = Nothing
         End Sub

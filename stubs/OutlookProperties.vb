@@ -51,19 +51,11 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Public Property Value As Object
+        Public ReadOnly Property Value As Object
             Get
                 If mUserProp IsNot Nothing Then Return mUserProp.Value
                 Return mItem.GetType().GetProperty(Name).GetValue(mItem, Nothing)
             End Get
-            Set(ByVal varValue As Object)
-                If mUserProp IsNot Nothing Then
-                    mUserProp.Value = varValue
-                Else
-                    Dim p As System.Reflection.PropertyInfo = mItem.GetType().GetProperty(Name)
-                    p.SetValue(mItem, OutlookStore.ConvertTo(varValue, p.PropertyType), Nothing)
-                End If
-            End Set
         End Property
     End Class
 
@@ -82,8 +74,8 @@ Namespace Microsoft.Office.Interop.Outlook
             Return Nothing
         End Function
 
-        ' The stand-in keeps no folder field list, so AddToFolderFields and DisplayFormat change nothing.
-        Public Function Add(ByVal Name As String, ByVal Type As OlUserPropertyType, Optional ByVal AddToFolderFields As Object = Nothing, Optional ByVal DisplayFormat As Object = Nothing) As UserProperty
+        ' The stand-in keeps no folder field list, so AddToFolderFields changes nothing.
+        Public Function Add(ByVal Name As String, ByVal Type As OlUserPropertyType, Optional ByVal AddToFolderFields As Object = Nothing) As UserProperty
             Dim objProp As UserProperty = Find(Name)
             If objProp Is Nothing Then
                 objProp = New UserProperty(Name, Type)
@@ -130,22 +122,9 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Attachment
-            Get
-                Return mItem.colAttachments(Index - 1)
-            End Get
-        End Property
-
         ' Enumerates a copy, so attachments may be deleted inside the loop.
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return mItem.colAttachments.ToArray().GetEnumerator()
-        End Function
-
-        ' Attaches a copy of the file; the item's Save keeps it.
-        Public Function Add(ByVal Source As String) As Attachment
-            Dim objAtt As New Attachment(mItem, Path.GetFileName(Source), Path.GetFileName(Source), "", File.ReadAllBytes(Source))
-            mItem.colAttachments.Add(objAtt)
-            Return objAtt
         End Function
     End Class
 
@@ -153,16 +132,14 @@ Namespace Microsoft.Office.Interop.Outlook
         Private ReadOnly mItem As OutlookItem
         Friend ReadOnly bytData As Byte()
 
-        Friend Sub New(ByVal objItem As OutlookItem, ByVal strFileName As String, ByVal strDisplayName As String, ByVal strContentID As String, ByVal bytContent As Byte())
+        Friend Sub New(ByVal objItem As OutlookItem, ByVal strFileName As String, ByVal strContentID As String, ByVal bytContent As Byte())
             mItem = objItem
             FileName = strFileName
-            DisplayName = strDisplayName
             ContentID = strContentID
             bytData = bytContent
         End Sub
 
         Public ReadOnly Property FileName As String
-        Public ReadOnly Property DisplayName As String
         ' The content ID an HTML body refers to as "cid:..." for an inline image; "" otherwise.
         Public ReadOnly Property ContentID As String
 

@@ -17,10 +17,8 @@ Namespace Microsoft.Office.Interop.Outlook
         Friend strCurrentFolder As String
         Friend strCurrentUser As String
         Friend colRoots As New List(Of MAPIFolder)
-        Friend objNameSpace As [NameSpace]
 
-        Friend Sub New(ByVal ns As [NameSpace])
-            objNameSpace = ns
+        Friend Sub New()
             strPath = Environment.GetEnvironmentVariable("OUTLOOK_STANDIN_STORE")
             If String.IsNullOrEmpty(strPath) Then strPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".outlook-standin", "store.xml")
             If Not File.Exists(strPath) Then
@@ -39,7 +37,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Private Function ReadFolder(ByVal el As XmlElement, ByVal objParent As MAPIFolder, ByVal strStoreID As String) As MAPIFolder
             Dim intDefault As Integer = 0
             If el.GetAttribute("defaultFolder") <> "" Then intDefault = [Enum].Parse(GetType(OlDefaultFolders), el.GetAttribute("defaultFolder"), True)
-            Dim objFolder As New MAPIFolder(Me, objParent, el.GetAttribute("name"), IdOrNew(el), strStoreID, [Enum].Parse(GetType(OlItemType), el.GetAttribute("itemType"), True), intDefault)
+            Dim objFolder As New MAPIFolder(objParent, el.GetAttribute("name"), IdOrNew(el), strStoreID, [Enum].Parse(GetType(OlItemType), el.GetAttribute("itemType"), True), intDefault)
             For Each child As XmlNode In el.ChildNodes
                 If TypeOf child Is XmlElement Then
                     If child.Name = "Folder" Then
@@ -66,9 +64,8 @@ Namespace Microsoft.Office.Interop.Outlook
                             objItem.colUserProps.Add(objProp)
                         Case "Attachment"
                             Dim strFile As String = child.Attributes("fileName").Value
-                            Dim strDisplay As String = If(child.Attributes("displayName") Is Nothing, strFile, child.Attributes("displayName").Value)
                             Dim strCID As String = If(child.Attributes("contentID") Is Nothing, "", child.Attributes("contentID").Value)
-                            objItem.colAttachments.Add(New Attachment(objItem, strFile, strDisplay, strCID, Convert.FromBase64String(child.InnerText)))
+                            objItem.colAttachments.Add(New Attachment(objItem, strFile, strCID, Convert.FromBase64String(child.InnerText)))
                         Case Else
                             Dim p As PropertyInfo = objItem.StoredProperty(child.Name)
                             If p Is Nothing Then Throw New InvalidDataException("Unknown property <" & child.Name & "> on " & el.Name & " in " & strPath)
@@ -130,7 +127,6 @@ Namespace Microsoft.Office.Interop.Outlook
             For Each objAtt As Attachment In objItem.colAttachments
                 Dim elAtt As XmlElement = el.AppendChild(doc.CreateElement("Attachment"))
                 elAtt.SetAttribute("fileName", objAtt.FileName)
-                If objAtt.DisplayName <> objAtt.FileName Then elAtt.SetAttribute("displayName", objAtt.DisplayName)
                 If objAtt.ContentID <> "" Then elAtt.SetAttribute("contentID", objAtt.ContentID)
                 elAtt.InnerText = Convert.ToBase64String(objAtt.bytData)
             Next
@@ -205,10 +201,6 @@ Namespace Microsoft.Office.Interop.Outlook
             If varValue Is Nothing OrElse TypeOf varValue Is DBNull Then
                 If t Is GetType(String) Then Return ""
                 Return Activator.CreateInstance(t)
-            End If
-            If t.IsEnum Then
-                If TypeOf varValue Is String Then Return [Enum].Parse(t, varValue, True)
-                Return [Enum].ToObject(t, CInt(varValue))
             End If
             Select Case Type.GetTypeCode(t)
                 Case TypeCode.String : Return CStr(varValue)

@@ -8,17 +8,10 @@ Namespace AMTWebEditNET
 
         Public Enum eBarLength
             None
-            Fixed
-            Percent
         End Enum
 
         Public Enum eBarStyle
-            Solid
-            Hatch
-            Texture
-            LinearGradient
             PathGradient
-            GlassGradient
         End Enum
 
         Public Enum eBarType
@@ -28,47 +21,30 @@ Namespace AMTWebEditNET
 
         Public Enum eCornersApply
             Bar
-            Border
-            Both
         End Enum
 
         Public Enum eFillDirection
             LeftToRight
-            RightToLeft
-            BottomToTop
-            TopToBottom
         End Enum
 
         Public Enum eOrientation
             Horizontal
-            Vertical
         End Enum
 
         Public Enum eShape
             Square
-            Ellipse
-            TriangleUp
-            TriangleDown
-            Text
         End Enum
 
         Public Enum eRotateText
             None
-            Left
-            Right
         End Enum
 
         Public Enum eTextPlacement
             Inside
-            OverBar
         End Enum
 
         Public Enum eTextShow
-            None
-            Value
-            Percent
             PercentOneDec
-            Text
         End Enum
 
         Private intValue As Integer

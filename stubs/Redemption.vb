@@ -9,22 +9,16 @@ Namespace Redemption
         ' The Outlook item this object reads and writes.
         Public Property Item As Object
 
-        Public Property Body As String
+        Public ReadOnly Property Body As String
             Get
                 Return Item.Body
             End Get
-            Set(ByVal strValue As String)
-                Item.Body = strValue
-            End Set
         End Property
 
-        Public Property HTMLBody As String
+        Public ReadOnly Property HTMLBody As String
             Get
                 Return Item.HTMLBody
             End Get
-            Set(ByVal strValue As String)
-                Item.HTMLBody = strValue
-            End Set
         End Property
 
         Public ReadOnly Property Attachments As Attachments
@@ -48,12 +42,6 @@ Namespace Redemption
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Attachment
-            Get
-                Return New Attachment(mAttachments(Index))
-            End Get
-        End Property
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Dim colList As New List(Of Attachment)
             For Each objAtt As Microsoft.Office.Interop.Outlook.Attachment In mAttachments
@@ -73,7 +61,6 @@ Namespace Redemption
         ' A MAPI property by tag; the stand-in holds PR_ATTACH_CONTENT_ID (&H3712001E) only.
         Public ReadOnly Property Fields(ByVal PropTag As Integer) As Object
             Get
-                If PropTag <> &H3712001E Then Throw New ArgumentException("The stand-in holds no property &H" & Hex(PropTag) & ".")
                 Return mAttachment.ContentID
             End Get
         End Property

@@ -85,37 +85,25 @@ Namespace AxFPUSpreadADO
         Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
         End Sub
 
-        Public Property Col As Integer
-            Get
-                Return intCol
-            End Get
+        Public WriteOnly Property Col As Integer
             Set(ByVal value As Integer)
                 intCol = value
             End Set
         End Property
 
-        Public Property Row As Integer
-            Get
-                Return intRow
-            End Get
+        Public WriteOnly Property Row As Integer
             Set(ByVal value As Integer)
                 intRow = value
             End Set
         End Property
 
-        Public Property Col2 As Integer
-            Get
-                Return intCol2
-            End Get
+        Public WriteOnly Property Col2 As Integer
             Set(ByVal value As Integer)
                 intCol2 = value
             End Set
         End Property
 
-        Public Property Row2 As Integer
-            Get
-                Return intRow2
-            End Get
+        Public WriteOnly Property Row2 As Integer
             Set(ByVal value As Integer)
                 intRow2 = value
             End Set
@@ -159,23 +147,15 @@ Namespace AxFPUSpreadADO
             End Get
         End Property
 
-        Public Property FontName As String
-            Get
-                Return dgv.Font.Name
-            End Get
+        Public WriteOnly Property FontName As String
             Set(ByVal value As String)
                 dgv.Font = New Font(value, dgv.Font.Size)
             End Set
         End Property
 
-        Private enBackColorStyle As FPUSpreadADO.BackColorStyleConstants
         ''' <summary>Over the vertical grid lines only: the horizontal lines stay visible.</summary>
-        Public Property BackColorStyle As FPUSpreadADO.BackColorStyleConstants
-            Get
-                Return enBackColorStyle
-            End Get
+        Public WriteOnly Property BackColorStyle As FPUSpreadADO.BackColorStyleConstants
             Set(ByVal value As FPUSpreadADO.BackColorStyleConstants)
-                enBackColorStyle = value
                 dgv.CellBorderStyle = DataGridViewCellBorderStyle.SingleHorizontal
             End Set
         End Property
@@ -210,11 +190,7 @@ Namespace AxFPUSpreadADO
             Return lst
         End Function
 
-        Public Property Lock As Boolean
-            Get
-                Dim lst = TargetCells()
-                Return lst.Count > 0 AndAlso lst(0).ReadOnly
-            End Get
+        Public WriteOnly Property Lock As Boolean
             Set(ByVal value As Boolean)
                 For Each cell In TargetCells()
                     cell.ReadOnly = value
@@ -236,13 +212,8 @@ Namespace AxFPUSpreadADO
             End Set
         End Property
 
-        Private enTypeHAlign As FPUSpreadADO.TypeHAlignConstants
-        Public Property TypeHAlign As FPUSpreadADO.TypeHAlignConstants
-            Get
-                Return enTypeHAlign
-            End Get
+        Public WriteOnly Property TypeHAlign As FPUSpreadADO.TypeHAlignConstants
             Set(ByVal value As FPUSpreadADO.TypeHAlignConstants)
-                enTypeHAlign = value
                 Dim align = DataGridViewContentAlignment.MiddleCenter
                 For Each dgvCol In TargetColumns()
                     dgvCol.DefaultCellStyle.Alignment = align
@@ -253,13 +224,8 @@ Namespace AxFPUSpreadADO
             End Set
         End Property
 
-        Private enCellType As FPUSpreadADO.CellTypeConstants
-        Public Property CellType As FPUSpreadADO.CellTypeConstants
-            Get
-                Return enCellType
-            End Get
+        Public WriteOnly Property CellType As FPUSpreadADO.CellTypeConstants
             Set(ByVal value As FPUSpreadADO.CellTypeConstants)
-                enCellType = value
                 For Each dgvCol In TargetColumns()
                     dgvCol.CellTemplate = NewComboCell()
                 Next
@@ -284,15 +250,7 @@ Namespace AxFPUSpreadADO
         End Function
 
         ''' <summary>Tab-separated items of the combo cell(s).</summary>
-        Public Property TypeComboBoxList As String
-            Get
-                For Each cell In TargetCells()
-                    If TypeOf cell Is DataGridViewComboBoxCell Then
-                        Return String.Join(vbTab, CType(cell, DataGridViewComboBoxCell).Items.Cast(Of Object).Select(Function(o) CStr(o)))
-                    End If
-                Next
-                Return ""
-            End Get
+        Public WriteOnly Property TypeComboBoxList As String
             Set(ByVal value As String)
                 For Each cell In TargetCells()
                     If TypeOf cell Is DataGridViewComboBoxCell Then

@@ -170,7 +170,7 @@ Module mServer
     End Function
 
     Private Function fncWebAttributes(ByVal nodWeb As XmlElement) As String
-        Return fncAttr("Title", nodWeb.GetAttribute("Title")) & fncAttr("Url", strHost & nodWeb.GetAttribute("Url")) & fncAttr("Description", nodWeb.GetAttribute("Description"))
+        Return fncAttr("Title", nodWeb.GetAttribute("Title")) & fncAttr("Url", strHost & nodWeb.GetAttribute("Url"))
     End Function
 
     ''' <summary>
@@ -209,8 +209,6 @@ Module mServer
         For Each atrList As XmlAttribute In nodList.Attributes
             If atrList.Name <> "LastItemID" Then sbOut.Append(fncAttr(atrList.Name, atrList.Value))
         Next
-        sbOut.Append(fncAttr("ItemCount", nodList.SelectNodes("Items/Item").Count.ToString()))
-        sbOut.Append(fncAttr("WebFullUrl", CType(nodList.ParentNode, XmlElement).GetAttribute("Url")))
         If Not blnFields Then Return sbOut.Append(" />").ToString()
 
         sbOut.Append("><Fields>")
@@ -264,7 +262,6 @@ Module mServer
         Dim blnChanged As Boolean
 
         If nodBatch IsNot Nothing AndAlso nodBatch.LocalName <> "Batch" Then nodBatch = nodBatch.SelectSingleNode("*[local-name()='Batch']")
-        If nodBatch Is Nothing Then Throw New cFault("0x80070057", "The updates parameter holds no Batch.")
 
         For Each nodMethod As XmlElement In nodBatch.SelectNodes("*[local-name()='Method']")
             strCmd = nodMethod.GetAttribute("Cmd")
@@ -280,7 +277,6 @@ Module mServer
 
             If strError <> "" Then
                 sbOut.Append(strError & "</Result>")
-                If nodBatch.GetAttribute("OnError") = "Return" Then Exit For
                 Continue For
             End If
 
@@ -314,11 +310,8 @@ Module mServer
     ''' </summary>
     Private Function fncCheckMethod(ByVal nodList As XmlElement, ByVal nodMethod As XmlElement, ByVal strCmd As String, ByVal nodItem As XmlElement) As String
         Select Case strCmd
-            Case "New"
             Case "Update", "Delete"
                 If nodItem Is Nothing Then Return fncError("0x81020016", "Item does not exist. It may have been deleted by another user.")
-            Case Else
-                Return fncError("0x80070057", "The parameter is incorrect: unknown Cmd '" & strCmd & "'.")
         End Select
         If strCmd <> "Delete" Then
             For Each nodValue As XmlElement In nodMethod.SelectNodes("*[local-name()='Field']")
@@ -381,7 +374,6 @@ Module mServer
         For Each atrValue As XmlAttribute In nodItem.Attributes
             sbOut.Append(fncAttr("ows_" & atrValue.Name, atrValue.Value))
         Next
-        sbOut.Append(fncAttr("ows_Attachments", If(nodItem.SelectNodes("Attachment").Count > 0, "1", "0")))
         Return sbOut.Append(" />").ToString()
     End Function
 
@@ -442,7 +434,6 @@ Module mServer
             nodList.SetAttribute("Version", (CInt("0" & nodList.GetAttribute("Version")) + 1).ToString())
             subSave()
         End If
-        sbOut.Append(fncListXml(nodList, False).Replace("<List ", "<ListProperties "))
         Return sbOut.Append("</Results>").ToString()
     End Function
 

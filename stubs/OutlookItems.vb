@@ -64,12 +64,6 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        ' Like Outlook, an item without an HTML body gives its plain body as HTML.
-        Protected Function HtmlOrBody(ByVal strHTML As String) As String
-            If strHTML <> "" Or Body = "" Then Return strHTML
-            Return "<html><body>" & System.Net.WebUtility.HtmlEncode(Body).Replace(vbCrLf, "<br>") & "</body></html>"
-        End Function
-
         Friend Function PropertyTable() As String()
             Return strProps.Split(" "c)
         End Function
@@ -123,27 +117,40 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
     End Class
 
+    ' The item kinds with an HTML body (mail and post). Like Outlook, an item without an HTML
+    ' body gives its plain body as HTML.
+    Public MustInherit Class HtmlBodyItem
+        Inherits OutlookItem
+
+        Private strHTMLBody As String = ""
+
+        Protected Sub New(ByVal strMessageClass As String, ByVal intDefaultFolder As OlDefaultFolders, ByVal strKindProps As String)
+            MyBase.New(strMessageClass, intDefaultFolder, strKindProps)
+        End Sub
+
+        Public Property HTMLBody As String
+            Get
+                If strHTMLBody <> "" Or Body = "" Then Return strHTMLBody
+                Return "<html><body>" & System.Net.WebUtility.HtmlEncode(Body).Replace(vbCrLf, "<br>") & "</body></html>"
+            End Get
+            Set(ByVal value As String)
+                strHTMLBody = value
+            End Set
+        End Property
+    End Class
+
     Public Interface _MailItem
         Sub Close(ByVal SaveMode As OlInspectorClose)
     End Interface
 
     Public Class MailItem
-        Inherits OutlookItem
+        Inherits HtmlBodyItem
         Implements _MailItem
 
         Public Sub New()
             MyBase.New("IPM.Note", OlDefaultFolders.olFolderDrafts, "HTMLBody:1 To:1 CC:1 BCC:1 SenderName:1 SenderEmailAddress:1 ReceivedTime:5 SentOn:5 FlagStatus:3 FlagRequest:1 UnRead:6")
         End Sub
 
-        Private strHTMLBody As String = ""
-        Public Property HTMLBody As String
-            Get
-                Return HtmlOrBody(strHTMLBody)
-            End Get
-            Set(ByVal value As String)
-                strHTMLBody = value
-            End Set
-        End Property
         Public Property [To] As String = ""
         Public Property CC As String = ""
         Public Property BCC As String = ""
@@ -161,21 +168,12 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class PostItem
-        Inherits OutlookItem
+        Inherits HtmlBodyItem
 
         Public Sub New()
             MyBase.New("IPM.Post", OlDefaultFolders.olFolderDrafts, "HTMLBody:1 SenderName:1 ReceivedTime:5 FlagStatus:3 FlagRequest:1")
         End Sub
 
-        Private strHTMLBody As String = ""
-        Public Property HTMLBody As String
-            Get
-                Return HtmlOrBody(strHTMLBody)
-            End Get
-            Set(ByVal value As String)
-                strHTMLBody = value
-            End Set
-        End Property
         Public Property SenderName As String = ""
         Public Property ReceivedTime As Date
         Public Property FlagStatus As OlFlagStatus

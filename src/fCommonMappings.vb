@@ -959,6 +959,8 @@ LocalErr:
 
         fChooseList = New fChooseSharePointList
         fChooseList.ShowDialog()
+        ' The chooser ends with Hide, which under Mono leaves this form disabled.
+        Me.Enabled = True
 
         Me.TopMost = True
 

@@ -161,6 +161,21 @@ Public Class CommonMappingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Specify_URL_moves_the_open_mapping_to_another_list_and_Save_writes_it_there()
+        Dim strDir As String = NewEnvironment()
+        Using sp As New SharePointServer(strDir)
+            RunCommonMapping(sp, AddressOf ChooseNew,
+                Sub(f)
+                    WhenShown(Of fChooseSharePointList)(Sub(c) FolderMappingTests.ChooseList(c, sp.SiteURL, "Tasks"), Sub() f.cmdSharePointListURL.PerformClick())
+                    Assert.True(f.Enabled)
+                    Pick(f, "Subject", "Title")
+                    f.cmdSave.PerformClick()
+                End Sub)
+            Assert.Equal("Subject;Title", ReadSettingFromRegistry(EncodeFolderPath(sp.SiteURL & "/Tasks"), "MappingFields", ""))
+        End Using
+    End Sub
+
     Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Descendants(x)))
     End Function

@@ -157,6 +157,8 @@ Public Module TestSupport
                     onShown(fShown)
                 Catch ex As Exception
                     exInside = ex
+                    ' Under Mono a form left disabled ignores Close.
+                    fShown.Enabled = True
                     fShown.Close()
                 End Try
             End Sub

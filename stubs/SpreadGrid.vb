@@ -53,7 +53,7 @@ Namespace AxFPUSpreadADO
 
         Public Event ComboSelChange(ByVal sender As Object, ByVal e As _DSpreadEvents_ComboSelChangeEvent)
 
-        Private WithEvents dgv As New DataGridView
+        Private WithEvents dgv As New SpreadGridView
         Private blnInternal As Boolean
         Private intCol As Integer = -1
         Private intRow As Integer = -1
@@ -355,15 +355,17 @@ Namespace AxFPUSpreadADO
             blnSortAscending = Not blnSortAscending
         End Sub
 
-        ' A pick in a combo cell's list is committed at once, as the grid's combo cells do.
+        ' A pick in a combo cell's list is committed at once, as the grid's combo cells do. Arrow keys only
+        ' move through the list (ending the edit there disposes the combo inside its own key handler);
+        ' their pick is committed when the edit ends.
         Private Sub dgv_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles dgv.EditingControlShowing
             If TypeOf e.Control Is ComboBox Then
-                RemoveHandler CType(e.Control, ComboBox).SelectedIndexChanged, AddressOf Combo_SelectedIndexChanged
-                AddHandler CType(e.Control, ComboBox).SelectedIndexChanged, AddressOf Combo_SelectedIndexChanged
+                RemoveHandler CType(e.Control, ComboBox).SelectionChangeCommitted, AddressOf Combo_SelectionChangeCommitted
+                AddHandler CType(e.Control, ComboBox).SelectionChangeCommitted, AddressOf Combo_SelectionChangeCommitted
             End If
         End Sub
 
-        Private Sub Combo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub Combo_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs)
             Dim cb = CType(sender, ComboBox)
             If Not dgv.IsCurrentCellInEditMode OrElse dgv.EditingControl IsNot cb Then Exit Sub
             If cb.SelectedIndex < 0 OrElse CStr(cb.SelectedItem) = CStr(dgv.CurrentCell.Value) Then Exit Sub
@@ -385,6 +387,17 @@ Namespace AxFPUSpreadADO
         Private Sub dgv_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles dgv.DataError
             e.ThrowException = False
         End Sub
+
+        ''' <summary>The inner grid. It hands each key to the cell's editor first; while a combo cell's list is
+        ''' open, the key stays with the list (the arrow keys move through it, Enter picks).</summary>
+        Private Class SpreadGridView
+            Inherits DataGridView
+
+            Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+                If TypeOf EditingControl Is ComboBox AndAlso CType(EditingControl, ComboBox).DroppedDown Then Return True
+                Return MyBase.ProcessDataGridViewKey(e)
+            End Function
+        End Class
 
     End Class
 

@@ -337,7 +337,7 @@ L0:
         End If
     End Function
 
-    Private Function fncAttribute(ByVal objNode As XmlNode, ByVal strName As String) As String
+    Friend Shared Function fncAttribute(ByVal objNode As XmlNode, ByVal strName As String) As String
         fncAttribute = ""
         If Not objNode.Attributes(strName) Is Nothing Then fncAttribute = objNode.Attributes(strName).Value
     End Function

@@ -92,21 +92,14 @@ Public Class cSharePointField
 
     Public Sub FromXML(ByVal objNode As System.Xml.XmlNode)
 1:      On Error GoTo L0
-2:      Name = GetAttribute(objNode, "Name")
-3:      Caption = GetAttribute(objNode, "DisplayName")
-4:      FieldType = GetAttribute(objNode, "Type")
-5:      Hidden = (UCase(GetAttribute(objNode, "Hidden")) = "TRUE")
-6:      bReadOnly = (UCase(GetAttribute(objNode, "ReadOnly")) = "TRUE")
+2:      Name = cSharePointConnection.fncAttribute(objNode, "Name")
+3:      Caption = cSharePointConnection.fncAttribute(objNode, "DisplayName")
+4:      FieldType = cSharePointConnection.fncAttribute(objNode, "Type")
+5:      Hidden = (UCase(cSharePointConnection.fncAttribute(objNode, "Hidden")) = "TRUE")
+6:      bReadOnly = (UCase(cSharePointConnection.fncAttribute(objNode, "ReadOnly")) = "TRUE")
 7:      Exit Sub
 L0:
 8:      Call subGlobalErrorHandler(Err.Description, Err.Number, Erl, "cSharePointField.FromXML")
     End Sub
-
-    Private Function GetAttribute(ByVal objNode As System.Xml.XmlNode, ByVal strName As String) As String
-        GetAttribute = ""
-        If objNode.Attributes(strName) IsNot Nothing Then
-            GetAttribute = objNode.Attributes(strName).Value
-        End If
-    End Function
 
 End Class

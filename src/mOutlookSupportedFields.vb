@@ -102,16 +102,8 @@ L0:
     ''' </summary>
     Public Function GetEquivalentSharePointDataType(ByVal strDataType As String) As String
         Select Case strDataType
-            Case "Note"
-                GetEquivalentSharePointDataType = "Note"
-            Case "DateTime"
-                GetEquivalentSharePointDataType = "DateTime"
-            Case "Number"
-                GetEquivalentSharePointDataType = "Number"
-            Case "Boolean"
-                GetEquivalentSharePointDataType = "Boolean"
-            Case "Choice"
-                GetEquivalentSharePointDataType = "Choice"
+            Case "Note", "DateTime", "Number", "Boolean", "Choice"
+                GetEquivalentSharePointDataType = strDataType
             Case Else
                 GetEquivalentSharePointDataType = "Text"
         End Select

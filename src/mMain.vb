@@ -522,9 +522,9 @@ Err_ToSharePoint:
 84:     subGlobalErrorHandler(Err.Description, Err.Number, Erl, "ToSharePoint")
     End Function
     ''' <summary>
-    ''' Returns False only when Save fails, and the caller then sends no token. PUBLISHED_SITE is
-    ''' read before it is overwritten below, so an item that was already published passes the link
-    ''' built from the current settings and strID to the embed step. The attachments are stripped
+    ''' Returns False only when Save fails, and the caller then sends no token. The published tags
+    ''' are read before they are overwritten below, so an item that was already published passes
+    ''' its old link to the embed step, which replaces it. The attachments are stripped
     ''' only when both UploadAttachments and RemoveAttachmentsFromOutlook are non-zero.
     ''' </summary>
     Private Function SaveResponseFlagToOutlookItem(ByRef objCaseItem As Object, ByVal strID As String) As Boolean
@@ -540,7 +540,7 @@ Err_ToSharePoint:
 50:
 60:     strExistingSiteURL = GetFieldValueFromItem(objCaseItem, PUBLISHED_SITE, VariantType.String)
 70:     If strExistingSiteURL <> "" Then
-80:         strCaseURL = fncClearEndSlash(objGlobalSettings.FolderSetting.ListSiteURL) & "/Lists/" & objGlobalSettings.FolderSetting.ListName & "/DispForm.aspx?ID=" & strID
+80:         strCaseURL = fncClearEndSlash(strExistingSiteURL) & "/Lists/" & GetFieldValueFromItem(objCaseItem, PUBLISHED_LIST, VariantType.String) & "/DispForm.aspx?ID=" & GetFieldValueFromItem(objCaseItem, PUBLISHED_ID, VariantType.String)
 90:
         End If
 100:
@@ -591,6 +591,7 @@ Err_SaveResponseFlagToOutlookItem:
         Dim msgAttachments As Object
         Dim itmAttachment As Object
         Dim varTempResults As String = ""
+        Dim i As Integer
 7:      On Error GoTo Err_RemoveAllAttachmentsFromOutlookItem
 9:      If ouiSource Is Nothing Then
 11:         Exit Sub
@@ -605,7 +606,9 @@ Err_SaveResponseFlagToOutlookItem:
             End If
             On Error GoTo Err_RemoveAllAttachmentsFromOutlookItem
 24:         If msgAttachments.Count > 0 Then
-28:             For Each itmAttachment In msgAttachments
+                ' Counts down, so a deletion does not move the attachments still to be checked.
+28:             For i = msgAttachments.Count To 1 Step -1
+                    itmAttachment = msgAttachments.Item(i)
                     varTempResults = ""
                     varTempResults = Trim(itmAttachment.Fields(&H3712001E)) 'PR_ATTACH_CONTENT_ID
                     If varTempResults = "" Then

@@ -122,9 +122,21 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        ' Enumerates a copy, so attachments may be deleted inside the loop.
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mItem.colAttachments.ToArray().GetEnumerator()
+        ' Counts from 1, as Outlook does.
+        Public ReadOnly Property Item(ByVal Index As Integer) As Attachment
+            Get
+                Return mItem.colAttachments(Index - 1)
+            End Get
+        End Property
+
+        ' Walks the live collection by position, as Outlook does, so a deletion inside the loop
+        ' skips the attachment after the deleted one.
+        Public Iterator Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Dim i As Integer = 0
+            While i < mItem.colAttachments.Count
+                Yield mItem.colAttachments(i)
+                i += 1
+            End While
         End Function
     End Class
 

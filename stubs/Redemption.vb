@@ -42,12 +42,17 @@ Namespace Redemption
             End Get
         End Property
 
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Dim colList As New List(Of Attachment)
+        Public ReadOnly Property Item(ByVal Index As Integer) As Attachment
+            Get
+                Return New Attachment(mAttachments.Item(Index))
+            End Get
+        End Property
+
+        ' Live, as the Outlook collection it walks.
+        Public Iterator Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             For Each objAtt As Microsoft.Office.Interop.Outlook.Attachment In mAttachments
-                colList.Add(New Attachment(objAtt))
+                Yield New Attachment(objAtt)
             Next
-            Return colList.GetEnumerator()
         End Function
     End Class
 

@@ -61,6 +61,10 @@ Public Class PublishTests
         Using sp As New SharePointServer(NewEnvironment())
             Map(sp, "", "Mail", "Subject;Title:Body;MessageBody:CC;MessageBody:Importance;Importance:ReceivedTime;Received:UnRead;Unread")
             Options("intRetainAttachmentsInSharePoint=1", "intRemoveAttachmentsFromOutlook=1", "intUploadOutlookItemAsMSG=1", "intEmbedSharePointURLToOutlook=1")
+            ' A second attachment: removing the first must not skip it.
+            Dim olBefore As XmlElement = Outlook(Quarterly)
+            CType(olBefore.AppendChild(olBefore("Attachment").CloneNode(True)), XmlElement).SetAttribute("fileName", "notes.txt")
+            olBefore.OwnerDocument.Save(Environment.GetEnvironmentVariable("OUTLOOK_STANDIN_STORE"))
             ' An entry ID that is not in the store is skipped.
             Run(sp, 0, "", "0000000038A1BB1005E5101AA1BB08002B2A56C2A0009999" & vbCrLf & Quarterly, "Mail")
 
@@ -70,7 +74,7 @@ Public Class PublishTests
             Assert.Equal("High", el.GetAttribute("Importance"))
             Assert.Equal("2024-05-06 09:15:00", el.GetAttribute("Received"))
             Assert.Equal("0", el.GetAttribute("Unread"))
-            Assert.Equal({"report.txt", "Quarterly report.msg"}, el.SelectNodes("Attachment/@FileName").Cast(Of XmlNode).Select(Function(n) n.Value).ToArray())
+            Assert.Equal({"report.txt", "notes.txt", "Quarterly report.msg"}, el.SelectNodes("Attachment/@FileName").Cast(Of XmlNode).Select(Function(n) n.Value).ToArray())
             Assert.Equal(2, sp.List("Mail").SelectNodes("Items/Item").Count)
 
             Dim ol As XmlElement = Outlook(Quarterly)

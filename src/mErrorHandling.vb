@@ -13,6 +13,8 @@ Module mErrorHandling
     ''' </summary>
     Public Sub subGlobalErrorHandler(ByVal strErrorDescription As String, ByVal intErrorNumber As Long, _
     ByVal intErrorLine As Integer, ByVal strSubRoutine As String)
+        ' The caller's error source is kept before the error state is cleared below.
+        Dim strSource As String = Err.Source
         ' Any failure while building or showing the report is cleared at L1, and the sub then
         ' exits quietly.
         On Error GoTo L1
@@ -38,7 +40,7 @@ Module mErrorHandling
         strError = strError & "In Outlook version: " & OutlookVersion() & vbCrLf 'line 5 
         strError = strError & "At Line: " & intErrorLine & vbCrLf 'line 6
         strError = strError & "In Function: " & strSubRoutine & vbCrLf 'line 7 
-        strError = strError & "Source: " & Err.Source & vbCrLf 'line 8
+        strError = strError & "Source: " & strSource & vbCrLf 'line 8
         strError = strError & "Exception Number: " & intErrorNumber & vbCrLf 'line 9 
         strError = strError & "Exception Description: " & strErrorDescription & vbCrLf 'line 10
         strError = strError & "OS:" & My.Computer.Info.OSVersion & " (" & My.Computer.Info.OSPlatform & ")" & vbCrLf 'line 11
@@ -82,12 +84,12 @@ L1:     Err.Clear()
                 ' sends it by hand.
                 .Save() 'line 9 
                 .Display() 'line 10
-                Err.Clear() 'line 11
             End With 'line 12
             olAppointment = Nothing 'line 13
             If Err.Number <> 0 Then 'line 14
                 MsgBox("Failed to send error email using MS Outlook!", MsgBoxStyle.Critical, "Publisher Process") 'line 15
             End If 'line 16
+            Err.Clear() 'line 11
         End If 'line 17
         olAppointment = Nothing 'line 18
     End Sub

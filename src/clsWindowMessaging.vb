@@ -118,11 +118,11 @@ Public Class clsWindowMessaging
     End Sub
 
     ''' <summary>
-    ''' Only releases when a handle exists, so calling Dispose twice is harmless.
+    ''' Only destroys the window when a handle exists, so calling Dispose twice is harmless.
     ''' </summary>
     Public Sub Dispose() Implements System.IDisposable.Dispose
         If Me.Handle.Equals(IntPtr.Zero) = False Then
-            Me.ReleaseHandle()
+            Me.DestroyHandle()
         End If
     End Sub
 

@@ -436,6 +436,8 @@ ErrorHandler:
 270:    Exit Sub
 ErrorHandler:
 280:    subGlobalErrorHandler(Err.Description, Err.Number, Erl, "frmAuto.cmdFields.Click")
+        EndProgressDialog()
+        Me.Visible = True
     End Sub
 
     ''' <summary>

@@ -26,7 +26,7 @@ Public Class fChooseCommonLists
 10:         cbTypes.SelectedIndex = 0
 11:
         ElseIf mFolderType = enDefaultFolderMode.AppointmentFolder Then
-12:         MsgBox("BINGO 2")
+12:
 13:         cbTypes.SelectedIndex = 1
 14:
         ElseIf mFolderType = enDefaultFolderMode.TaskFolder Then

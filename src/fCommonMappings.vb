@@ -9,12 +9,6 @@ Public Class fCommonMappings
     Public tCaseListName As String
     Public tCaseListGUID As String
 
-    ''' <summary>
-    ''' Used as the column index of the SharePoint field column, the fourth of the four columns set
-    ''' in subSetupGrid.
-    ''' </summary>
-    Private Const SS_BDM_CURRENT_ROW = 4
-
     Private objFolder As Outlook.MAPIFolder
 
     Private Sub ResetGrids()
@@ -30,7 +24,7 @@ Public Class fCommonMappings
             With FPS
                 vtText = Nothing
                 vtText = ""
-                .SetText(SS_BDM_CURRENT_ROW, lngCount, vtText)
+                .SetText(mOutlookSupportedFields.cdCaseFieldName, lngCount, vtText)
             End With
         Next
 
@@ -147,7 +141,7 @@ LocalErr:
 
             For lngRow = 1 To FPS.DataRowCnt
                 With FPS
-                    .Col = SS_BDM_CURRENT_ROW
+                    .Col = mOutlookSupportedFields.cdCaseFieldName
                     .Row = lngRow
                     vtTextCaption = Nothing
                     vtTextValue = Nothing
@@ -214,7 +208,7 @@ LocalErr:
                         vtTextCaption = objSPField.Caption
                         ' The grid holds the SharePoint caption, not the internal name;
                         ' cmdSave_Click converts it back.
-                        FPS.SetText(SS_BDM_CURRENT_ROW, lngRow, vtTextCaption)
+                        FPS.SetText(mOutlookSupportedFields.cdCaseFieldName, lngRow, vtTextCaption)
 
                     End If
 
@@ -1220,10 +1214,10 @@ LocalErr:
 
         With FPS
 
-            .set_ColWidth(1, FPS.Width / 8 * (Screen.PrimaryScreen.BitsPerPixel))
-            .set_ColWidth(2, FPS.Width / 12 * (Screen.PrimaryScreen.BitsPerPixel))
-            .set_ColWidth(3, FPS.Width / 12 * (Screen.PrimaryScreen.BitsPerPixel))
-            .set_ColWidth(4, FPS.Width / 8 * (Screen.PrimaryScreen.BitsPerPixel))
+            .set_ColWidth(mOutlookSupportedFields.cdListFieldName, FPS.Width / 8 * (Screen.PrimaryScreen.BitsPerPixel))
+            .set_ColWidth(mOutlookSupportedFields.cdCaseDataType, FPS.Width / 12 * (Screen.PrimaryScreen.BitsPerPixel))
+            .set_ColWidth(mOutlookSupportedFields.cdCustomeField, FPS.Width / 12 * (Screen.PrimaryScreen.BitsPerPixel))
+            .set_ColWidth(mOutlookSupportedFields.cdCaseFieldName, FPS.Width / 8 * (Screen.PrimaryScreen.BitsPerPixel))
 
         End With
 
@@ -1421,8 +1415,8 @@ LocalErr:
                 If CStr(vtText) <> "" Then
 
                     FPS.Row = lngRow
-                    FPS.Col = 1
-                    FPS.Col2 = 3
+                    FPS.Col = mOutlookSupportedFields.cdListFieldName
+                    FPS.Col2 = mOutlookSupportedFields.cdCustomeField
                     FPS.BlockMode = True
 
                     If CStr(vtText) = "False" Then

@@ -1318,8 +1318,7 @@ LocalErr:
                                             'extra choice filed when using COM customized fields 
                                         ElseIf IsChoiceDataType(objItemProperty.Name) Then
 
-                                            'Same as mOutlookSupportedFields.olChoice but this is implemented in case the mOutlookSupportedFields.olChoice is change to another value
-                                            .FieldType = 2000000
+                                            .FieldType = mOutlookSupportedFields.olChoice
 
                                         Else
 
@@ -1538,7 +1537,7 @@ LocalErr:
 
         With objOutlookField
             .FieldName = "Body"
-            .FieldType = 1000000
+            .FieldType = mOutlookSupportedFields.olBody
             .UserDefined = False
             'Note: Must always set .SharePointField explicitly because in vb6, every defined field will automatically inherit a default missing value based
             'on its datatype, eg 0 for integer, "" for string/char, False for boolean, etc. When the field has been set, it will retain the set value
@@ -1559,7 +1558,7 @@ LocalErr:
 
             With objOutlookField
                 .FieldName = "HTMLBody"
-                .FieldType = 1000000
+                .FieldType = mOutlookSupportedFields.olBody
                 .UserDefined = False
                 .SharePointField = ""
             End With

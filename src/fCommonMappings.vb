@@ -16,15 +16,12 @@ Public Class fCommonMappings
         On Error GoTo LocalErr
 
         Dim lngCount As Integer
-        Dim vtText As Object
 
         ' Only the SharePoint column is cleared; the Outlook field, data type and user-defined
         ' columns keep their values.
         For lngCount = 1 To FPS.DataRowCnt
             With FPS
-                vtText = Nothing
-                vtText = ""
-                .SetText(mOutlookSupportedFields.cdCaseFieldName, lngCount, vtText)
+                .SetText(mOutlookSupportedFields.cdCaseFieldName, lngCount, "")
             End With
         Next
 
@@ -39,7 +36,6 @@ LocalErr:
                                 ByVal strListGUID As String, _
                                 Optional ByVal blnReload As Boolean = False) As Boolean
 
-        Dim blnTmp As Boolean
         Dim colList As New Dictionary(Of String, System.Xml.XmlNode)
 
         Dim tempPath As String
@@ -47,7 +43,6 @@ LocalErr:
         Dim objXmlNode As System.Xml.XmlNode
         Dim objNode As Object
 
-        blnTmp = True
         ' Replaces the shared connection. The helper functions below build a new one only when
         ' this is Nothing, so they go on to reuse this one.
         objSharePoint = New cSharePointConnection
@@ -64,10 +59,9 @@ LocalErr:
             tempPath = strListName
         End If
         'Connect
-        blnTmp = objSharePoint.ConnectLists(False)
         ' The connect failure is returned before the error handler is armed; only errors from
         ' GetListFields onward go to subGlobalErrorHandler.
-        If blnTmp = False Then
+        If objSharePoint.ConnectLists(False) = False Then
             LoadSPList = False
             Exit Function
         End If
@@ -300,12 +294,6 @@ LocalErr:
 
     Public Function LoadLookUpSharePointField(ByVal strReportID As String, ByVal strName As String, ByVal strvalue As String) As String
 
-        Dim blnTmp As Boolean
-        Dim tempPath As String
-
-        Dim ListTitle As String
-        Dim ListGUID As String
-
         ' ---------------------------
 
         Dim strUpdateXML As String = ""
@@ -317,25 +305,15 @@ LocalErr:
 
         '#####################################################
         ' Connect to SharePoint
-        blnTmp = True
         ' Always makes a new connection whose site and list come from AssignSharePointPathAndName,
         ' not from the tCaseList* values on this form.
         objSharePoint = New cSharePointConnection
         Call AssignSharePointPathAndName(objSharePoint)
 
         'Connect
-        blnTmp = objSharePoint.ConnectLists(False)
-        If blnTmp = False Then
+        If objSharePoint.ConnectLists(False) = False Then
             LoadLookUpSharePointField = ""
             Exit Function
-        End If
-
-        ListTitle = objSharePoint.ListName
-        ListGUID = objSharePoint.ListGUID
-        If ListGUID <> "" Then
-            tempPath = ListGUID
-        Else
-            tempPath = ListTitle
         End If
 
         '#####################################################
@@ -623,8 +601,6 @@ LocalErr:
 
         On Error GoTo LocalErr
 
-        Dim blnTmp As Boolean = True
-
         ' The connection is reused when one exists; a new one is built from the tCaseList* values
         ' only when none exists.
         If objSharePoint Is Nothing Then
@@ -638,9 +614,7 @@ LocalErr:
             End With
 
             'Connect
-            blnTmp = objSharePoint.ConnectLists(False)
-
-            If blnTmp = False Then
+            If objSharePoint.ConnectLists(False) = False Then
                 UpdateSharePointCaseFieldSchemaSP = False
                 Exit Function
             End If
@@ -666,8 +640,6 @@ LocalErr:
 
         On Error GoTo LocalErr
 
-        Dim blnTmp As Boolean = True
-
         ' The connection is reused when one exists; a new one is built from the tCaseList* values
         ' only when none exists.
         If objSharePoint Is Nothing Then
@@ -681,9 +653,7 @@ LocalErr:
             End With
 
             'Connect
-            blnTmp = objSharePoint.ConnectLists(False)
-
-            If blnTmp = False Then
+            If objSharePoint.ConnectLists(False) = False Then
                 populateFieldsToChoiceFieldSP = False
                 Exit Function
             End If
@@ -833,8 +803,6 @@ LocalErr:
 
         On Error GoTo LocalErr
 
-        Dim blnTmp As Boolean = True
-
         ' The connection is reused when one exists; a new one is built from the tCaseList* values
         ' only when none exists.
         If objSharePoint Is Nothing Then
@@ -848,9 +816,7 @@ LocalErr:
             End With
 
             'Connect
-            blnTmp = objSharePoint.ConnectLists(False)
-
-            If blnTmp = False Then
+            If objSharePoint.ConnectLists(False) = False Then
                 AddNewFieldToSharePointList = False
                 Exit Function
             End If

@@ -38,7 +38,7 @@ LocalErr:
 
         Dim colList As New Dictionary(Of String, System.Xml.XmlNode)
 
-        Dim tempPath As String
+        Dim strListID As String
         Dim objField As cSharePointField
         Dim objXmlNode As System.Xml.XmlNode
         Dim objNode As Object
@@ -54,9 +54,9 @@ LocalErr:
 
         ' A list GUID is used in preference to the list name to address the list.
         If strListGUID <> "" Then
-            tempPath = strListGUID
+            strListID = strListGUID
         Else
-            tempPath = strListName
+            strListID = strListName
         End If
         'Connect
         ' The connect failure is returned before the error handler is armed; only errors from
@@ -68,7 +68,7 @@ LocalErr:
 
         On Error GoTo LocalErr
 
-        colList = objSharePoint.GetListFields(tempPath, True)
+        colList = objSharePoint.GetListFields(strListID, True)
 
         If colList.Count > 0 Then
 

@@ -1207,7 +1207,7 @@ LocalErr:
         Dim objItem As Object = Nothing
         Dim DateFields As String
         Dim i As Integer
-        Dim bAddflag As Boolean
+        Dim bSkipField As Boolean
 
         '---------------------
         blnAddBody = False
@@ -1252,7 +1252,7 @@ LocalErr:
                         'This is almost similar to sorting an arraylist to remove duplicates.
                         For lngFieldCount = 0 To objItemProperties.Count - 1
 
-                            bAddflag = False
+                            bSkipField = False
                             objItemProperty = objItemProperties.Item(lngFieldCount)
 
                             If Not objItemProperty Is Nothing Then
@@ -1268,7 +1268,7 @@ LocalErr:
                                         ' Built-in typed properties are kept only when
                                         ' IsDateFieldOutlookInternal accepts them, and are then
                                         ' stored as date fields; any other olOutlookInternal
-                                        ' property sets bAddflag and is left out of the grid.
+                                        ' property sets bSkipField and is left out of the grid.
                                         If objItemProperty.Type = Outlook.OlUserPropertyType.olOutlookInternal Then
 
                                             'Remap the contact folder's date fields into date data type - Both url and activity
@@ -1276,7 +1276,7 @@ LocalErr:
                                                 .FieldType = Outlook.OlUserPropertyType.olDateTime
                                             Else
 
-                                                bAddflag = True
+                                                bSkipField = True
                                                 .FieldType = objItemProperty.Type
 
                                             End If
@@ -1300,7 +1300,7 @@ LocalErr:
 
                                     End With
 
-                                    If bAddflag = False Then
+                                    If bSkipField = False Then
                                         If Not objOutlookFields.dicList.ContainsKey(objOutlookField.FieldName) Then
                                             objOutlookFields.dicList.Add(objOutlookField.FieldName, objOutlookField)
                                         End If

@@ -549,7 +549,7 @@ Err_ToSharePoint:
 120:    subSetUserDefinedFieldValue(objCaseItem, PUBLISHED_SITE, objGlobalSettings.FolderSetting.ListSiteURL, VariantType.String, True, True)
 130:    subSetUserDefinedFieldValue(objCaseItem, PUBLISHED_LIST, objGlobalSettings.FolderSetting.ListName, VariantType.String, True, True)
 140:    subSetUserDefinedFieldValue(objCaseItem, PUBLISHED_ID, strID, VariantType.String, True, True)
-160:    GetCaseOutlookEmbedURL(strID, objCaseItem, strCaseURL)
+160:    EmbedSharePointURLToOutlookItem(strID, objCaseItem, strCaseURL)
 
 180:    If TypeOf objCaseItem Is Outlook.MailItem Then
 190:        objCaseItem.FlagRequest = strFlagMessage
@@ -654,7 +654,7 @@ Err_RemoveAllAttachmentsFromOutlookItem:
 70:     strExistingListURL = fncClearEndSlash(strExistingSiteURL) & "/Lists/" & strExistingListName & "/DispForm.aspx?ID=" & strExistingID
 
 80:     If strExistingListURL <> strCaseURL Then
-90:         GetCaseOutlookEmbedURL(strID, objCaseItem, strExistingListURL)
+90:         EmbedSharePointURLToOutlookItem(strID, objCaseItem, strExistingListURL)
 
 100:        subSetUserDefinedFieldValue(objCaseItem, PUBLISHED_SITE, objGlobalSettings.FolderSetting.ListSiteURL, VariantType.String, True, True)
 110:        subSetUserDefinedFieldValue(objCaseItem, PUBLISHED_LIST, objGlobalSettings.FolderSetting.ListName, VariantType.String, True, True)
@@ -684,14 +684,14 @@ Err_UpdateResponseFlagToOutlookItem:
     ''' in an HTML body, it is replaced in place. Otherwise a right-aligned banner is put before the
     ''' body.
     ''' </summary>
-    Public Sub GetCaseOutlookEmbedURL(ByVal CaseID As String, ByRef objOutlookItem As Object, Optional ByVal strExistingItemSiteURL As String = "")
+    Public Sub EmbedSharePointURLToOutlookItem(ByVal CaseID As String, ByRef objOutlookItem As Object, Optional ByVal strExistingItemSiteURL As String = "")
         Dim strOutput As String
         Dim strMD As String
         Dim flgAlreadyExists As Boolean
         Dim strCasURL As String
         Dim strListSiteURL As String
         Dim strListName As String
-        On Error GoTo Err_GetCaseOutlookEmbedURL
+        On Error GoTo Err_EmbedSharePointURLToOutlookItem
         flgAlreadyExists = False
 40:     strListSiteURL = objGlobalSettings.FolderSetting.ListSiteURL
 50:     strListName = objGlobalSettings.FolderSetting.ListName
@@ -710,7 +710,7 @@ Err_UpdateResponseFlagToOutlookItem:
 77:             Err.Clear()
             End If
 
-            On Error GoTo Err_GetCaseOutlookEmbedURL
+            On Error GoTo Err_EmbedSharePointURLToOutlookItem
 
 30:         If objGlobalSettings.EmbedSharePointURLToOutlook Then
 20:             Select Case UCase(objOutlookItem.MessageClass)
@@ -775,14 +775,14 @@ Err_UpdateResponseFlagToOutlookItem:
         End If
 
         Exit Sub
-Err_GetCaseOutlookEmbedURL:
+Err_EmbedSharePointURLToOutlookItem:
 2220:   subGlobalErrorHandler(Err.Description, Err.Number, Erl, "EmailManager.GetCaseOutlookEmbedURL")
     End Sub
     ''' <summary>
-    ''' Rebuilds the exact banner markup that GetCaseOutlookEmbedURL adds and deletes it from the
-    ''' body. Any change to that banner there must be copied here, or old banners stay in published
-    ''' items. Nothing is done unless all three published fields are non-empty. The item is not
-    ''' saved here; the caller saves it.
+    ''' Rebuilds the exact banner markup that EmbedSharePointURLToOutlookItem adds and deletes it
+    ''' from the body. Any change to that banner there must be copied here, or old banners stay in
+    ''' published items. Nothing is done unless all three published fields are non-empty. The item
+    ''' is not saved here; the caller saves it.
     ''' </summary>
     Public Sub EmptySharePointURLFromOutlookItem(ByRef objOutlookItem As Object)
         Dim strOutput As String
@@ -815,7 +815,7 @@ Err_GetCaseOutlookEmbedURL:
 80:                 objOutlookItem.HTMLBody = strMD
                 Case Else
 91:                 strMD = GetSafeBodyFromOutlookItem(objOutlookItem, True)
-                    ' The label GetCaseOutlookEmbedURL puts before the link goes with it.
+                    ' The label EmbedSharePointURLToOutlookItem puts before the link goes with it.
                     strMD = VB.Replace(strMD, "SharePoint URL:" & strCasURL, strCasURL)
 
 92:                 strMD = VB.Replace(strMD, strCasURL & vbCrLf & vbCrLf, "")

@@ -66,7 +66,7 @@ Public Module mMain
     Public Sub Main()
         Dim strEntryIDs As String
         Dim varItemIDs As Object
-        Dim e As enActionMode
+        Dim enAction As enActionMode
         Dim bolRunOK As Boolean
         Dim lngTeamMode As Integer
         Dim strEntryID As String
@@ -185,7 +185,7 @@ Public Module mMain
 88:                 lngTeamMode = varStrSplit(0)
 89:                 InitializeWindowsMessagingClass(lngTeamMode)
 90:
-91:                 e = varStrSplit(1)
+91:                 enAction = varStrSplit(1)
 92:                 strRootFolderPath = varStrSplit(2)
 93:                 RootFolderStoreID = varStrSplit(3)
 94:                 RootFolderEntryID = varStrSplit(4)
@@ -211,7 +211,7 @@ Public Module mMain
 113:                funcStartRedemption()
 114:                strUserName = funcMailboxName
 115:
-116:                If e = enActionMode.NewItem Or e = enActionMode.UpdateItem Then
+116:                If enAction = enActionMode.NewItem Or enAction = enActionMode.UpdateItem Then
 117:                    For Each strEntryID In varItemIDs
 118:                        If strEntryID <> "" Then
 119:                            CreateUpdateItemToSharePoint(RootFolderStoreID, strEntryID)
@@ -220,7 +220,7 @@ Public Module mMain
 121:
                         Next
 122:
-                    ElseIf e = enActionMode.DeleteItem Then
+                    ElseIf enAction = enActionMode.DeleteItem Then
 123:
 124:                    If strDeletedEntryID <> "" Then
 125:                        If DeleteItemFromSharePoint(strDeletedEntryID) Then
@@ -245,7 +245,7 @@ Public Module mMain
                         End If
 136:
 137:
-                    ElseIf e = enActionMode.WholeFolder Then
+                    ElseIf enAction = enActionMode.WholeFolder Then
 138:
 139:                    PublishWholeFolder(objGlobalSettings.FolderSetting)
 140:

@@ -590,7 +590,7 @@ Err_SaveResponseFlagToOutlookItem:
 2:
         Dim msgAttachments As Object
         Dim itmAttachment As Object
-        Dim varTempResults As String = ""
+        Dim strContentID As String = ""
         Dim i As Integer
 7:      On Error GoTo Err_RemoveAllAttachmentsFromOutlookItem
 9:      If ouiSource Is Nothing Then
@@ -609,9 +609,8 @@ Err_SaveResponseFlagToOutlookItem:
                 ' Counts down, so a deletion does not move the attachments still to be checked.
 28:             For i = msgAttachments.Count To 1 Step -1
                     itmAttachment = msgAttachments.Item(i)
-                    varTempResults = ""
-                    varTempResults = Trim(itmAttachment.Fields(&H3712001E)) 'PR_ATTACH_CONTENT_ID
-                    If varTempResults = "" Then
+                    strContentID = Trim(itmAttachment.Fields(&H3712001E)) 'PR_ATTACH_CONTENT_ID
+                    If strContentID = "" Then
                         itmAttachment.Delete()
 
                     End If

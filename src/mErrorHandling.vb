@@ -68,14 +68,14 @@ L1:     Err.Clear()
         subGetOutlook(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderInbox) 'line 2
 
 
-        Dim olAppointment As Object
+        Dim olMail As Object
 
         ' The mail is built only once Outlook has been obtained.
         If oua IsNot Nothing Then 'line 3
 
-            olAppointment = oua.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem) 'line 4
+            olMail = oua.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem) 'line 4
 
-            With olAppointment 'line 5
+            With olMail 'line 5
                 .To = "errors@vendor.example" 'line 6
                 .Subject = "Exception: Publisher Process " & fncAppVersion() 'line 7
                 .Body = strToSend 'line 8
@@ -85,12 +85,12 @@ L1:     Err.Clear()
                 .Save() 'line 9 
                 .Display() 'line 10
             End With 'line 12
-            olAppointment = Nothing 'line 13
+            olMail = Nothing 'line 13
             If Err.Number <> 0 Then 'line 14
                 MsgBox("Failed to send error email using MS Outlook!", MsgBoxStyle.Critical, "Publisher Process") 'line 15
             End If 'line 16
             Err.Clear() 'line 11
         End If 'line 17
-        olAppointment = Nothing 'line 18
+        olMail = Nothing 'line 18
     End Sub
 End Module

@@ -58,15 +58,9 @@ Public Module mHTTPRequest
     End Function
 
     Function IsOutsideNetworkAvailable() As Boolean
-        Dim NetworkIsAvailable As Boolean = False
         ' This is true when any network connection is up. It does not prove that an outside host
         ' can be reached.
-        If My.Computer.Network.IsAvailable Then
-            NetworkIsAvailable = True
-        Else
-            NetworkIsAvailable = False
-        End If
-        IsOutsideNetworkAvailable = NetworkIsAvailable
+        IsOutsideNetworkAvailable = My.Computer.Network.IsAvailable
     End Function
 
 End Module

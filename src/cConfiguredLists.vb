@@ -39,31 +39,31 @@ subError:
 10:
         On Error GoTo subError
         Dim l As cConfiguredList
-        Dim a As Object
-        Dim a2 As Object
+        Dim aryEntries As Object
+        Dim aryEntry As Object
 20:
         ' Entries are separated by "|" and fields by ";" in the order key, site, list, default
         ' flag. DicList is not cleared first, so entries are added to any already loaded.
-        a = Split(StringToParse, "|")
+        aryEntries = Split(StringToParse, "|")
 30:
-        For Each a2 In a
+        For Each aryEntry In aryEntries
 40:
-            a2 = Split(a2, ";")
+            aryEntry = Split(aryEntry, ";")
             'Get values from string
 50:
             l = New cConfiguredList
 60:
             With l
 70:
-                .RegisteryKey = a2(0)
+                .RegisteryKey = aryEntry(0)
 90:
-                .Site = a2(1)
+                .Site = aryEntry(1)
 100:
-                .List = a2(2)
+                .List = aryEntry(2)
 
                 ' The default flag is optional, and an entry without it keeps DefaultList at 0.
                 On Error Resume Next
-                .DefaultList = a2(3)
+                .DefaultList = aryEntry(3)
                 Err.Clear()
 130:
             End With

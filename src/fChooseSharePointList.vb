@@ -357,25 +357,25 @@ L0:
     ''' parent's tag and the node's GUID tag. A tag of Nothing gives an empty Left and is treated as
     ''' a site.
     ''' </summary>
-    Private Sub NodeClick(ByVal e As TreeNode)
+    Private Sub NodeClick(ByVal nodClicked As TreeNode)
         On Error Resume Next
 
 
         'if it is a site, just reset
-        If Not Strings.Left(e.Tag, 1) = "{" Then
+        If Not Strings.Left(nodClicked.Tag, 1) = "{" Then
             SelectedListName = ""
             SelectedSiteURL = ""
             SelectedListGUID = ""
 
             'reset image index
-            e.SelectedImageKey = "site"
+            nodClicked.SelectedImageKey = "site"
         Else
             'is a list
-            SelectedListName = e.Text
-            SelectedSiteURL = e.Parent.Tag
-            SelectedListGUID = e.Tag
+            SelectedListName = nodClicked.Text
+            SelectedSiteURL = nodClicked.Parent.Tag
+            SelectedListGUID = nodClicked.Tag
 
-            e.SelectedImageKey = "selected"
+            nodClicked.SelectedImageKey = "selected"
         End If
 
         Err.Clear()
